@@ -207,6 +207,8 @@ Public Class frmMain
                 Application.DoEvents()
             Loop Until blnAMLSearchKeyTimeout = True
         Catch ex As Exception
+            tmrAMLSearchKeyTimer.Enabled = False
+            blnAMLSearchKeyTimeout = False                  'Leave no timeout behind for the next comm port
             Return False
         End Try
         tmrAMLSearchKeyTimer.Enabled = False
@@ -227,7 +229,11 @@ Public Class frmMain
         lblAMLSearch.Visible = True
         For Each strCommPort As String In strPorts            'Search all comm ports until an AML is found
             SerialPort.PortName = strCommPort                 'Set the comm port to the ith iteration
-            SerialPort.Open()                                 'Open the comm port
+            Try
+                SerialPort.Open()                             'Open the comm port
+            Catch ex As Exception
+                Continue For                                  'The comm port is in use or can't be opened, continue searching on the next one
+            End Try
             lblAMLSearch.Text = "Searching for AML on " & strCommPort
             If AMLInOperateMode() = True Then         'Search for an AML
                 SerialPort.Close()

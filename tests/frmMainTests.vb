@@ -13,6 +13,17 @@ Public Class frmMainTests
         Assert.Equal({"Connect AML", "No AML Was Found"}, lstCaptions)
     End Sub
 
+    ''' <summary>A listed comm port that cannot be opened, as one held by another program, is passed over (here a plain file: root opens a held port).</summary>
+    <Fact>
+    Public Sub SearchGoesOnPastACommPortThatCannotBeOpened()
+        File.WriteAllText("/dev/ttyUSB9", "")
+        Try
+            Assert.Equal({"Connect AML", "No AML Was Found"}, RunFrmMain())
+        Finally
+            File.Delete("/dev/ttyUSB9")
+        End Try
+    End Sub
+
     <Fact>
     Public Sub ChosenHEXFileIsSavedAndShownAtTheNextStart()
         Dim strMenuFile As String = Path.Combine(Path.GetTempPath(), "menu-choice.hex")
