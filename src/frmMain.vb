@@ -152,7 +152,7 @@ Public Class frmMain
         SerialPort.ReadTimeout = 5000
         Try
             SerialPort.Read(strReturnFromAML, 0, 1)        'Get response from AML after command 40 is sent
-            Do Until Asc(New String(strReturnFromAML)) = Asc(Chr(6)) 'Loop until an ACK (Chr(6)) is returned
+            Do Until Asc(strReturnFromAML(0)) = ACK 'Loop until an ACK is returned
                 SerialPort.Read(strReturnFromAML, 0, 1)
                 Application.DoEvents()
             Loop
@@ -167,7 +167,7 @@ Public Class frmMain
             SerialPort.ReadTimeout = 7000                       'Wait 7 seconds for a response from the AML
             SerialPort.Read(strOneByteFromComPort, 0, 1)
             SerialPort.DiscardInBuffer()                        'Don't care about any other data the AML may send back after the return from this HEX file line
-            If Asc(New String(strOneByteFromComPort)) = Asc(Chr(6)) Then
+            If Asc(strOneByteFromComPort(0)) = ACK Then
                 Return True
             End If
             Return False                                        'Return a FAIL, the AML didn't respond with an ACK character
