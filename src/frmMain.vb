@@ -42,7 +42,6 @@ Public Class frmMain
     Private Sub btnDownload_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDownload.Click
         Dim i As Integer
         Dim k As Integer
-        Dim strCR As String = System.Convert.ToChar(13) & System.Convert.ToChar(10) 'Create the CR + LF character set for response to AML from PC
         Dim intFileLines As Integer
         Dim strPath2Filename As String = txtHEXFile2Download.Text  'Create a local variable to hold the file path + name to download for error handling
         Dim strReadAfterCmd As String
@@ -74,7 +73,7 @@ Public Class frmMain
                 System.Threading.Thread.Sleep(2000)
                 strResponseBackFromPC2AML = SerialPort.ReadExisting()
                 If Not strResponseBackFromPC2AML.Contains("OK>") Then
-                    SerialPort.Write(strCR)                         'Send a CR for the AML to respond with the initial return "OK>"
+                    SerialPort.Write(vbCrLf)                        'Send a CR for the AML to respond with the initial return "OK>"
                     System.Threading.Thread.Sleep(1500)
                     strResponseBackFromPC2AML = SerialPort.ReadExisting()
                     If Not strResponseBackFromPC2AML.Contains("OK>") Then
@@ -93,7 +92,7 @@ Public Class frmMain
                 End If
                 MessageBox.Show("W A R N I N G: It is extremely important that the AML is NOT interrupted during the program download.", "NO NOT DISRUPT THIS PROCESS!", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 Do                                                  'Read in each line from the HEX file, send it to the AML, and update the progress bar
-                    strReadAfterCmd = objFileReaderObj.ReadLine() & strCR     'Get one line from the file stream and add the CR + LF for the AML
+                    strReadAfterCmd = objFileReaderObj.ReadLine() & vbCrLf    'Get one line from the file stream and add the CR + LF for the AML
                     SerialPort.Write(strReadAfterCmd)               'Send one HEX file line (+ CR + LF) to the AML.
                     If Not GetAMLReturn() Then                      'The AML sends back an acknowledgement for each line successfully processed.
                         MessageBox.Show("There has been an error processing data to send to the AML.", "Processing Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
