@@ -189,7 +189,7 @@ Public Class frmMain
         End If
     End Sub
     Private Function AMLInOperateMode() As Boolean
-        Dim strFirstFiveCharacters As String  'Found that the new (1.2) AMLs include a string of characters after a "12" is sent.
+        Dim strLineFromAML As String  'Found that the new (1.2) AMLs include a string of characters after a "12" is sent.
         Dim blnReturnFromAMLinOperateMode As Boolean = False
         SerialPort.DiscardInBuffer()
         SerialPort.ReadTimeout = 5000                       'Wait 5 seconds for a response from the AML
@@ -197,8 +197,8 @@ Public Class frmMain
         tmrAMLSearchKeyTimer.Enabled = True
         Try
             Do
-                strFirstFiveCharacters = SerialPort.ReadLine()
-                If strFirstFiveCharacters.Contains("#BA") Then
+                strLineFromAML = SerialPort.ReadLine()
+                If strLineFromAML.Contains("#BA") Then
                     blnReturnFromAMLinOperateMode = True
                     Exit Do
                 End If
